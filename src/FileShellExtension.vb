@@ -263,7 +263,7 @@ Public Class FileShellExtension
                                 If split2(2) = "0" Then
                                     use = Replace(line, "|0", "|1")
                                 ElseIf split2(2) = "2" Then
-                                    use = Replace(line, "|2", "|1")
+                                    use = split2(0) & "|" & split2(1) & "|1"
                                 ElseIf split2(2) = "1" Then
                                     use = line
                                 End If
