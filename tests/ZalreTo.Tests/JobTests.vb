@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports Microsoft.Win32
-
 ' The program keeps its files beside its executable and its menu entry in the machine's registry,
 ' so the tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -60,7 +57,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub SendFromTheMenuUploadsTheQueuedFile()
-        Dim server = StartServer("user1")
+        Dim server = StartServer()
         File.WriteAllText(Path.Combine(Path.GetDirectoryName(Exe), "Regist.txt"), "user1 " & server.Url)
         Dim list = Path.Combine(Path.GetDirectoryName(Exe), "TransList.txt")
         File.Delete(list)
@@ -74,7 +71,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub SendAgainPostsEveryRowNotSentAndMarksWhatTheServerAnswers()
-        Dim server = StartServer("user1")
+        Dim server = StartServer()
         File.WriteAllText(Beside("Regist.txt"), "user1 " & server.Url)
         Dim waiting = NewFile("w.txt"), failed = NewFile("f.txt")
         File.WriteAllLines(Beside("TransList.txt"), {waiting & "|20261201|0", failed & "|20261130|2"})
@@ -159,14 +156,15 @@ Public Class JobTests
         Return Processes.Last()
     End Function
 
-    ' The upload server's stand-in, on a free port of this machine, saving into a folder of its own.
-    Private Function StartServer(ByVal ParamArray ids As String()) As (Url As String, Folder As String)
+    ' The upload server's stand-in, on a free port of this machine, saving into a folder of its own
+    ' and accepting the ID user1.
+    Private Function StartServer() As (Url As String, Folder As String)
         Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         probe.Start()
         Dim url = String.Format("http://127.0.0.1:{0}/upload/", CType(probe.LocalEndpoint, Net.IPEndPoint).Port)
         probe.Stop()
-        Dim folder = Directory.CreateDirectory(Path.Combine(Work, "server")).FullName
-        Dim server = Start("mono", String.Format("""{0}"" {1} ""{2}"" {3}", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UploadServer.exe"), url, folder, String.Join(" ", ids)))
+        Dim folder = Path.Combine(Work, "server")
+        Dim server = Start("mono", String.Format("""{0}"" {1} ""{2}"" user1", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UploadServer.exe"), url, folder))
         server.StandardOutput.ReadLine()  ' "listening on ..."
         Return (url, folder)
     End Function
