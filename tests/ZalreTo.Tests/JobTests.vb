@@ -12,7 +12,9 @@ Public Class JobTests
     Implements IDisposable
 
     Private Const MenuKey As String = "*\shell\AlranoUpload"
-    Private ReadOnly Exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ZalreTo.exe")
+    ' The test's build folder, where ZalreTo.exe and the stand-in's UploadServer.exe are copied.
+    Private Shared ReadOnly Output As String = AppDomain.CurrentDomain.BaseDirectory
+    Private Shared ReadOnly Exe As String = Path.Combine(Output, "ZalreTo.exe")
     Private ReadOnly Processes As New List(Of Process)
     Private ReadOnly Work As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
 
@@ -24,7 +26,7 @@ Public Class JobTests
         For Each process In Processes
             If Not process.HasExited Then process.Kill()
         Next
-        For Each folder In {Application.StartupPath, Path.GetDirectoryName(Exe)}
+        For Each folder In {Application.StartupPath, Output}
             File.Delete(Path.Combine(folder, "Regist.txt"))
             File.Delete(Path.Combine(folder, "TransList.txt"))
         Next
@@ -58,8 +60,8 @@ Public Class JobTests
     <Fact>
     Public Sub SendFromTheMenuUploadsTheQueuedFile()
         Dim server = StartServer()
-        File.WriteAllText(Path.Combine(Path.GetDirectoryName(Exe), "Regist.txt"), "user1 " & server.Url)
-        Dim list = Path.Combine(Path.GetDirectoryName(Exe), "TransList.txt")
+        File.WriteAllText(Path.Combine(Output, "Regist.txt"), "user1 " & server.Url)
+        Dim list = Path.Combine(Output, "TransList.txt")
         File.Delete(list)
         Dim sent = NewFile("a b.txt")
         Start("mono", String.Format("""{0}"" ""{1}""", Exe, sent))
@@ -164,7 +166,7 @@ Public Class JobTests
         Dim url = String.Format("http://127.0.0.1:{0}/upload/", CType(probe.LocalEndpoint, Net.IPEndPoint).Port)
         probe.Stop()
         Dim folder = Path.Combine(Work, "server")
-        Dim server = Start("mono", String.Format("""{0}"" {1} ""{2}"" user1", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UploadServer.exe"), url, folder))
+        Dim server = Start("mono", String.Format("""{0}"" {1} ""{2}"" user1", Path.Combine(Output, "UploadServer.exe"), url, folder))
         server.StandardOutput.ReadLine()  ' "listening on ..."
         Return (url, folder)
     End Function
