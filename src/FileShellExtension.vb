@@ -75,8 +75,8 @@ Public Class FileShellExtension
     Public Sub Unregister(ByVal fileType As String, ByVal shellKeyName As String)
         Dim keyPath As String = String.Format("{0}\shell\{1}", fileType, shellKeyName)
 
-        ' DeleteSubKeyTree throws if the key is already gone, for example on a second unregister.
-        Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(keyPath)
+        ' A key that is already gone, for example on a second unregister, is no error.
+        Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(keyPath, False)
     End Sub
 
     Private Sub FileShellExtension_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
@@ -255,9 +255,9 @@ Public Class FileShellExtension
 
                         For Each line As String In sLine
                             Application.DoEvents()
-                            ' Rows are matched by substring, so every list line containing this
-                            ' path is rewritten, including longer paths that contain it.
-                            If line.Contains(GvString) Then
+                            ' Only lines whose path is this row's path are rewritten, not longer
+                            ' paths that contain it.
+                            If Split(line, "|")(0) = GvString Then
                                 Dim split2 As String() = Split(line, "|")
 
                                 If split2(2) = "0" Then
@@ -271,7 +271,7 @@ Public Class FileShellExtension
                                 ' line. sLine is a snapshot taken before the upload, so matching
                                 ' uses the old text.
                                 Dim readText As New StreamReader(sPath)
-                                Dim s = readText.ReadToEnd().Replace(line, use)
+                                Dim s = Regex.Replace(readText.ReadToEnd(), "(?m)^" & Regex.Escape(line) & "(?=\r?$)", Function(m) use)
                                 readText.Close()
                                 Dim write As New StreamWriter(sPath)
                                 write.Write(s)
@@ -283,10 +283,10 @@ Public Class FileShellExtension
                         ' stay as they are.
                         For Each line As String In sLine
                             Application.DoEvents()
-                            If line.Contains(GvString) Then
+                            If Split(line, "|")(0) = GvString Then
                                 Dim use As String = Replace(line, "|0", "|2")
                                 Dim readText As New StreamReader(sPath)
-                                Dim s = readText.ReadToEnd().Replace(line, use)
+                                Dim s = Regex.Replace(readText.ReadToEnd(), "(?m)^" & Regex.Escape(line) & "(?=\r?$)", Function(m) use)
                                 readText.Close()
                                 Dim write As New StreamWriter(sPath)
                                 write.Write(s)
@@ -461,9 +461,8 @@ Public Class FileShellExtension
             File.Create(sPath).Dispose()
         End If
 
-        ' Trim is applied to the length, so only an empty box is rejected. Spaces count as
-        ' content.
-        If (Trim(txtID.Text.Length) = 0) Or (Trim(txtURL.Text.Length) = 0) Then
+        ' A box holding only spaces counts as empty.
+        If (Trim(txtID.Text).Length = 0) Or (Trim(txtURL.Text).Length = 0) Then
             MsgBox("ID 혹은 서버URL 값이 없습니다.")
             Exit Sub
         End If

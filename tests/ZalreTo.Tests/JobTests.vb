@@ -83,6 +83,14 @@ Public Class JobTests
         Assert.Equal({"성공", "성공"}, Column(form, 3))
         Assert.Equal(File.ReadAllBytes(failed), File.ReadAllBytes(Path.Combine(server.Folder, "f.txt")))
 
+        ' Lines queued after the list was read, whose paths hold a sent one, keep their status.
+        File.WriteAllLines(Beside("TransList.txt"), {waiting & "|20261201|0"})
+        form = LoadedForm()
+        Dim longer = {waiting & ".bak|20261201|0", Path.Combine(Work, "x") & waiting & "|20261201|0"}
+        File.AppendAllLines(Beside("TransList.txt"), longer)
+        Handle(form, "ReTransBtn_Click")
+        Assert.Equal({waiting & "|20261201|1"}.Concat(longer), File.ReadAllLines(Beside("TransList.txt")))
+
         ' An ID the server refuses: the row shows the server's error and the line fails.
         File.WriteAllText(Beside("Regist.txt"), "nobody " & server.Url)
         File.WriteAllLines(Beside("TransList.txt"), {waiting & "|20261201|0"})
@@ -116,6 +124,7 @@ Public Class JobTests
         Dim form As New FileShellExtension()
         form.Register("*", "AlranoUpload", "AlraNo전송", "command")
         form.Unregister("*", "AlranoUpload")
+        form.Unregister("*", "AlranoUpload")  ' a second time, with the key gone
         Using key = Registry.ClassesRoot.OpenSubKey(MenuKey)
             Assert.Null(key)
         End Using
