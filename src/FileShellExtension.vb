@@ -169,7 +169,7 @@ Public Class FileShellExtension
 
         ' The record format is path|yyyyMMdd|status, with status 0 for waiting, 1 for success and
         ' 2 for failure. The path must not contain '|'.
-        Dim sString As String = sFile & "|" & Format(Date.Today, "yyyyMMdd") & "|" & CStr(0) & vbNewLine
+        Dim sString As String = sFile & "|" & Format(Date.Today, "yyyyMMdd") & "|0" & vbNewLine
         My.Computer.FileSystem.WriteAllText(m_FilePath, sString, True)
     End Sub
 
@@ -233,8 +233,7 @@ Public Class FileShellExtension
                     ' case and takes the failure branch.
                     Dim split1 As String() = Split(sSplit(UBound(sSplit)), ":")
                     Dim GvString As String = CStr(GV.Item(1, ii).Value)
-                    Dim sPath As String = m_FilePath
-                    Dim sLine() As String = IO.File.ReadAllLines(sPath)
+                    Dim sLine() As String = IO.File.ReadAllLines(m_FilePath)
                     '파일업로드후 성공실패여부를 파일리스트에 아래에 else문 결과적용한다.
                     '파일업로드 00이면 정상업로드
                     Select Case split1(0)
@@ -270,10 +269,10 @@ Public Class FileShellExtension
                                 ' The whole list file is reread and rewritten for each matching
                                 ' line. sLine is a snapshot taken before the upload, so matching
                                 ' uses the old text.
-                                Dim readText As New StreamReader(sPath)
+                                Dim readText As New StreamReader(m_FilePath)
                                 Dim s = Regex.Replace(readText.ReadToEnd(), "(?m)^" & Regex.Escape(line) & "(?=\r?$)", Function(m) use)
                                 readText.Close()
-                                Dim write As New StreamWriter(sPath)
+                                Dim write As New StreamWriter(m_FilePath)
                                 write.Write(s)
                                 write.Close()
                             End If
@@ -285,10 +284,10 @@ Public Class FileShellExtension
                             Application.DoEvents()
                             If Split(line, "|")(0) = GvString Then
                                 Dim use As String = Replace(line, "|0", "|2")
-                                Dim readText As New StreamReader(sPath)
+                                Dim readText As New StreamReader(m_FilePath)
                                 Dim s = Regex.Replace(readText.ReadToEnd(), "(?m)^" & Regex.Escape(line) & "(?=\r?$)", Function(m) use)
                                 readText.Close()
-                                Dim write As New StreamWriter(sPath)
+                                Dim write As New StreamWriter(m_FilePath)
                                 write.Write(s)
                                 write.Close()
                             End If
@@ -421,8 +420,7 @@ Public Class FileShellExtension
 #End Region
 
     Private Sub SucessDelBtn_Click(sender As Object, e As EventArgs) Handles SucessDelBtn.Click
-        Dim sPath As String = m_FilePath
-        Dim lines() As String = IO.File.ReadAllLines(sPath)
+        Dim lines() As String = IO.File.ReadAllLines(m_FilePath)
         Dim use As String = ""
 
         For Each line As String In lines
@@ -432,7 +430,7 @@ Public Class FileShellExtension
                 use = use & line & vbNewLine
             End If
         Next
-        Dim write As New StreamWriter(sPath)
+        Dim write As New StreamWriter(m_FilePath)
         write.Write(use)
         write.Close()
         m_iRow = 0
@@ -441,10 +439,8 @@ Public Class FileShellExtension
     End Sub
 
     Private Sub TotalDelBtn_Click(sender As Object, e As EventArgs) Handles TotalDelBtn.Click
-        Dim sPath As String = m_FilePath
-        Dim write As New StreamWriter(sPath)
-        Dim use As String = ""
-        write.Write(use)
+        Dim write As New StreamWriter(m_FilePath)
+        write.Write("")
         write.Close()
         GV.Rows.Clear()
         m_iRow = 0
@@ -466,9 +462,7 @@ Public Class FileShellExtension
             MsgBox("ID 혹은 서버URL 값이 없습니다.")
             Exit Sub
         End If
-        Dim sId = txtID.Text
-        Dim sURL = txtURL.Text
-        Dim sString As String = sId & " " & sURL
+        Dim sString As String = txtID.Text & " " & txtURL.Text
         My.Computer.FileSystem.WriteAllText(sPath, sString, False)
     End Sub
 
