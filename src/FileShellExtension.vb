@@ -256,9 +256,8 @@ Public Class FileShellExtension
                             Application.DoEvents()
                             ' Only lines whose path is this row's path are rewritten, not longer
                             ' paths that contain it.
-                            If Split(line, "|")(0) = GvString Then
-                                Dim split2 As String() = Split(line, "|")
-
+                            Dim split2 As String() = Split(line, "|")
+                            If split2(0) = GvString Then
                                 If split2(2) = "0" Then
                                     use = Replace(line, "|0", "|1")
                                 ElseIf split2(2) = "2" Then
